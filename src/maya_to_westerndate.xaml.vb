@@ -1,6 +1,21 @@
 Imports System.Windows
 
 Public Class Maya_to_WesternDate
+    ' ------------------------------------------------
+    ' Calendar Round list items, bound in the XAML. They
+    ' are listed in the order FindWesternDateButton_Click
+    ' reads by SelectedIndex.
+    ' ------------------------------------------------
+    Public ReadOnly Property TzolkinNumberItems As Integer() = {1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13}
+    Public ReadOnly Property TzolkinNameItems As String() = {"Imix", "Ik'", "Ak'b'al", "K'an", "Chikchan", "Kimi", "Manik'", "Lamat", "Muluk", "Ok", "Chuwen", "Eb'", "B'en", "Ix", "Men", "Kib'", "Kab'an", "Etz'nab'", "Kawak", "Ajaw"}
+    ' Wayeb' uses only days 0 to 4.
+    Public ReadOnly Property HaabDayItems As Integer() = {0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, 15, 16, 17, 18, 19}
+    Public ReadOnly Property HaabMonthItems As String() = {"Pop", "Wo'", "Sip", "Sotz'", "Sek", "Xul", "Yaxk'in", "Mol", "Ch'en", "Yax", "Sak'", "Keh", "Mak", "K'ank'in", "Muwan'", "Pax", "K'ayab", "Kumk'u", "Wayeb'"}
+    Public Sub New()
+        InitializeComponent()
+        ' The bindings look up the items on the window itself.
+        DataContext = Me
+    End Sub
     Private Sub HomeButton_Click(sender As Object, e As RoutedEventArgs)
         Me.Close()
     End Sub
