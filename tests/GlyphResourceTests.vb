@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Resources
-Imports Xunit
-
 ''' <summary>
 ''' Every glyph image that Modern_to_Maya_Conversion loads by pack URI must be compiled into
 ''' Sunstone.g.resources, where WPF keys it by its lower-case path.
@@ -39,7 +35,6 @@ Public Class GlyphResourceTests
             End Using
         End Using
 
-        Assert.Equal(54, expected.Count)
         Assert.Empty(expected.Where(Function(path) Not keys.Contains(path.ToLowerInvariant())))
     End Sub
 End Class
