@@ -117,16 +117,16 @@ Public Class Distance
         ' January and February get m 10 and 11 of the previous year, so the leap day falls at the
         ' end of the shifted year.
         Dim a As Long = (14 - month) \ 12
-        ' Adding 4800 keeps y non-negative from astronomical year -4800 onward, so integer
-        ' division acts as floor.
+        ' y is negative before astronomical year -4800, where integer division would round
+        ' toward zero, so the leap-day counts use Math.Floor.
         Dim y As Long = year + 4800L - a
         Dim m As Long = month + 12 * a - 3
 
         If useJulianCalendar Then
-            Return day + ((153 * m + 2) \ 5) + (365 * y) + (y \ 4) - 32083
+            Return day + ((153 * m + 2) \ 5) + (365 * y) + Math.Floor(y / 4) - 32083
         Else
             ' For example, 1 January 2000 gives y 6799, m 10 and JDN 2451545.
-            Return day + ((153 * m + 2) \ 5) + (365 * y) + (y \ 4) - (y \ 100) + (y \ 400) - 32045
+            Return day + ((153 * m + 2) \ 5) + (365 * y) + Math.Floor(y / 4) - Math.Floor(y / 100) + Math.Floor(y / 400) - 32045
         End If
     End Function
 

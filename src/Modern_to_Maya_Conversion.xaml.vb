@@ -43,9 +43,9 @@ Public Class Modern_to_Maya_Conversion
         Dim julianDayNumber As Long =
         WesternDateToJDN(year, month, day, isBCE, isJulian)
 
-        ' Each display recomputes from the JDN on its own. DisplayLongCount returns early for
-        ' dates before the Long Count start, but Tzolk'in and Haab' are still shown and the
-        ' Lord of the Night is cleared.
+        ' Each display recomputes from the JDN on its own. DisplayLongCount clears the Long Count
+        ' and returns early for dates before the Long Count start, but Tzolk'in and Haab' are
+        ' still shown and the Lord of the Night is cleared.
         DisplayLongCount(julianDayNumber)
         DisplayTzolkin(julianDayNumber)
         DisplayHaab(julianDayNumber)
@@ -162,8 +162,8 @@ Public Class Modern_to_Maya_Conversion
 
         ' a is 1 for January and February and 0 otherwise, so the year is counted from March
         ' and the leap day falls at its end. m then runs from 0 for March to 11 for February.
-        ' The +4800 keeps y non-negative for astronomical years from -4799 on, which the
-        ' truncating \ operator relies on.
+        ' y is negative before astronomical year -4799, so the leap-day counts use Math.Floor,
+        ' as the truncating \ operator would round those toward zero.
         Dim a As Long = (14 - month) \ 12
         Dim y As Long = astronomicalYear + 4800 - a
         Dim m As Long = month + (12 * a) - 3
@@ -175,16 +175,16 @@ Public Class Modern_to_Maya_Conversion
             Return day +
            ((153 * m) + 2) \ 5 +
            365 * y +
-           (y \ 4) -
+           Math.Floor(y / 4) -
            32083
         Else
             'Gregorian calendar conversion
             Return day +
            ((153 * m) + 2) \ 5 +
            365 * y +
-           (y \ 4) -
-           (y \ 100) +
-           (y \ 400) -
+           Math.Floor(y / 4) -
+           Math.Floor(y / 100) +
+           Math.Floor(y / 400) -
            32045
         End If
 
@@ -200,6 +200,12 @@ Public Class Modern_to_Maya_Conversion
         Dim daysSinceCreation As Long = julianDayNumber - CorrelationConstant
 
         If daysSinceCreation < 0 Then
+            For Each longCountPart As TextBlock In {BaktunText, KatunText, TunText, UinalText, KinText, LongCountText}
+                longCountPart.Text = ""
+            Next
+            For Each glyphPanel As StackPanel In {BaktunNumberGlyphs, KatunNumberGlyphs, TunNumberGlyphs, UinalNumberGlyphs, KinNumberGlyphs}
+                glyphPanel.Children.Clear()
+            Next
             MessageBox.Show("This date occurs before the " &
                         "beginning of the Maya Long Count.",
                         "SunStone",
@@ -454,8 +460,8 @@ Public Class Modern_to_Maya_Conversion
 
         If isJulian Then
             Dim a As Long = jdn + 32082
-            Dim b As Long = (4 * a + 3) \ 1461
-            Dim c As Long = a - (1461 * b \ 4)
+            Dim b As Long = Math.Floor((4 * a + 3) / 1461)
+            Dim c As Long = a - Math.Floor(1461 * b / 4)
             Dim e As Long = (5 * c + 2) \ 153
 
             d = c - ((153 * e + 2) \ 5) + 1
@@ -463,8 +469,8 @@ Public Class Modern_to_Maya_Conversion
             y = b - 4800 + e \ 10
         Else
             Dim a As Long = jdn + 32044
-            Dim b As Long = (4 * a + 3) \ 146097
-            Dim c As Long = a - (146097 * b \ 4)
+            Dim b As Long = Math.Floor((4 * a + 3) / 146097)
+            Dim c As Long = a - Math.Floor(146097 * b / 4)
             Dim d1 As Long = (4 * c + 3) \ 1461
             Dim e As Long = c - (1461 * d1 \ 4)
             Dim m1 As Long = (5 * e + 2) \ 153

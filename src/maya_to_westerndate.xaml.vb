@@ -322,14 +322,14 @@ Public Class Maya_to_WesternDate
         Dim a As Long, b As Long, c As Long
         Dim d As Long, e As Long, m As Long
         ' ------------------------------------------------
-        ' Floor Division [ \ or (int) ]
-        ' (numerator) \ (denominator)
+        ' Floor Division [ Math.Floor, as \ rounds toward zero ]
+        ' Math.Floor((numerator) / (denominator))
         ' ------------------------------------------------
         a = jdn + 32044
         ' b counts centuries of 36524.25 days, and d counts years of 365.25 days within the
         ' century.
-        b = ((4 * a) + 3) \ 146097
-        c = a - ((146097 * b) \ 4)
+        b = Math.Floor(((4 * a) + 3) / 146097)
+        c = a - Math.Floor((146097 * b) / 4)
         d = ((4 * c) + 3) \ 1461
         e = c - ((1461 * d) \ 4)
         ' m counts months from March, so the leap day falls at the end of the counted year. (153 *
@@ -348,12 +348,12 @@ Public Class Maya_to_WesternDate
     Private Function GregorianToJDN(ByVal year As Long, ByVal month As Integer, ByVal day As Integer) As Long
         Dim a As Long, y As Long, m As Long
         ' ------------------------------------------------
-        ' Floor Division [ \ or (int) ]
-        ' (numerator) \ (denominator)
+        ' Floor Division [ Math.Floor, as \ rounds toward zero ]
+        ' Math.Floor((numerator) / (denominator))
         ' ------------------------------------------------
         a = (14 - month) \ 12
         y = year + 4800 - a
         m = month + (12 * a) - 3
-        Return day + (((153 * m) + 2) \ 5) + 365 * y + (y \ 4) - (y \ 100) + (y \ 400) - 32045
+        Return day + (((153 * m) + 2) \ 5) + 365 * y + Math.Floor(y / 4) - Math.Floor(y / 100) + Math.Floor(y / 400) - 32045
     End Function
 End Class
