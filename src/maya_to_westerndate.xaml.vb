@@ -30,8 +30,8 @@ Public Class Maya_to_WesternDate
         Dim jdn As Long, year As Long, month As Integer, day As Integer
         Dim monthNames() As String
         Dim westernEra As String, displayYear As Long
-        Dim tzolkinNumber As Integer, tzolkinName As Integer, haabDay As Integer, haabMonth As Integer
-        Dim targetAbsoluteDay As Integer
+        Dim tzolkinNumber As Integer, tzolkinNameIndex As Integer, haabDay As Integer, haabMonth As Integer
+        Dim haabDayOfYear As Integer
         Dim haabMonthNumber As Integer
         Dim haabDayNumber As Integer
         Dim fromYear As Long, toYear As Long
@@ -58,7 +58,7 @@ Public Class Maya_to_WesternDate
             ' Convert ComboBox selections to calendar values.
             ' ------------------------------------------------------------------------------------------------
             tzolkinNumber = TzolkinNumberComboBox.SelectedIndex + 1 ' 1 to 13
-            tzolkinName = TzolkinNameComboBox.SelectedIndex         ' 0 to 19
+            tzolkinNameIndex = TzolkinNameComboBox.SelectedIndex    ' 0 to 19
             haabDay = HaabDayComboBox.SelectedIndex                 ' 0 to 19 or 0 to 4
             haabMonth = HaabMonthComboBox.SelectedIndex             ' 0 to 18
             ' ------------------------------------------------------------------------------------------------
@@ -139,7 +139,7 @@ Public Class Maya_to_WesternDate
                 ' Stop searching once the requested Calendar Round combination is
                 ' located.
                 ' ----------------------------------------------------------------
-                If (loopTzolkinNumber = tzolkinNumber AndAlso loopTzolkinNameIndex = tzolkinName AndAlso loopHaabDayNumber = targetDayInYear) Then
+                If (loopTzolkinNumber = tzolkinNumber AndAlso loopTzolkinNameIndex = tzolkinNameIndex AndAlso loopHaabDayNumber = targetDayInYear) Then
                     matchedDayIndex = dayIndex
                     Exit For
                 End If
@@ -290,27 +290,27 @@ Public Class Maya_to_WesternDate
             ' Calculate the Calendar Round: Tzolk'in and Haab'.
             ' ------------------------------------------------
             tzolkinNumber = CInt(((totalDays + 3) Mod 13) + 1)
-            tzolkinName = CInt((totalDays + 19) Mod 20)
+            tzolkinNameIndex = CInt((totalDays + 19) Mod 20)
             ' ------------------------------------------------------------------------------------------------
             ' Calculate the zero-based Haab' day number within the year by offsetting the day count by 348.
             ' Values from 360 through 364 fall in Wayeb'.
             ' ------------------------------------------------
-            targetAbsoluteDay = CInt((totalDays + 348) Mod 365)
+            haabDayOfYear = CInt((totalDays + 348) Mod 365)
             ' ------------------------------------------------------------------------------------------------
             ' Handle the five unlucky wayeb' days.
             ' ------------------------------------------------------------------------------------------------
-            If targetAbsoluteDay >= 360 Then
+            If haabDayOfYear >= 360 Then
                 haabMonthNumber = 18
-                haabDayNumber = targetAbsoluteDay - 360
+                haabDayNumber = haabDayOfYear - 360
             Else
                 ' Example: day of year 348 gives month 17, day 8.
-                haabMonthNumber = targetAbsoluteDay \ 20
-                haabDayNumber = targetAbsoluteDay Mod 20
+                haabMonthNumber = haabDayOfYear \ 20
+                haabDayNumber = haabDayOfYear Mod 20
             End If
             ' Tzolk'in numbers 1 to 13 map to indices 0 to 12. The other values are already
             ' zero-based indices.
             TzolkinNumberComboBox.SelectedIndex = tzolkinNumber - 1
-            TzolkinNameComboBox.SelectedIndex = tzolkinName
+            TzolkinNameComboBox.SelectedIndex = tzolkinNameIndex
             HaabDayComboBox.SelectedIndex = haabDayNumber
             HaabMonthComboBox.SelectedIndex = haabMonthNumber
         End If
