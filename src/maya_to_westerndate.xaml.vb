@@ -39,7 +39,6 @@ Public Class Maya_to_WesternDate
         Dim calendarRoundStartJdn As Long, calendarRoundEndJdn As Long
         Dim matchingDates As List(Of String)
         Dim targetDayInYear As Integer
-        Dim baseDayJdn As Long
         Dim currentJdn As Long
         Dim loopTzolkinNumber As Integer
         Dim loopTzolkinNameIndex As Integer
@@ -157,8 +156,7 @@ Public Class Maya_to_WesternDate
             ' Establish a known occurrence of the requested Calendar Round date by adding the matched day
             ' index to the Julian Day Number of the Long Count epoch (584283).
             ' ------------------------------------------------------------------------------------------------
-            baseDayJdn = 584283 + matchedDayIndex
-            currentJdn = baseDayJdn
+            currentJdn = 584283 + matchedDayIndex
             ' ------------------------------------------------------------------------------------------------
             ' Move forward by repeatedly adding the Calendar Round cycle (18980 days) until currentJdn is no
             ' earlier than the start of the search range.
@@ -265,7 +263,7 @@ Public Class Maya_to_WesternDate
             ' ------------------------------------------------
             ' Convert the Julian Day Number to a Gregorian date.
             ' ------------------------------------------------
-            Call JDNToGregorian(jdn, year, month, day)
+            JDNToGregorian(jdn, year, month, day)
             ' ------------------------------------------------
             ' Combine the astronomical year with its historical era.
             ' ------------------------------------------------
